@@ -49,6 +49,8 @@ Option Explicit On
 
         Dim DevStatus As Boolean, HasSignal As Boolean
 
+        NumDevices = 0
+
         Do
 
             ' Devices are counted by probing indices 0, 1, 2… until the signal query fails. If
