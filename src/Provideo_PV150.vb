@@ -80,11 +80,15 @@ Option Explicit On
 
         Dim TRUE_ As Boolean = True
         Dim GPIOdata As Long
+        Dim DevStatus As Boolean
 
 
         On Error Resume Next
 
-        If PV_GpioGetData(xDev, GPIOdata) = TRUE_ Then
+        ' A call that throws leaves DevStatus False, so the read fails with -1.
+        DevStatus = PV_GpioGetData(xDev, GPIOdata)
+
+        If DevStatus = TRUE_ Then
 
             GetPort = CInt(GPIOdata)
 
