@@ -36,12 +36,10 @@ Option Explicit On
 
     Public Function Init(ByVal xDev As Integer) As Boolean
 
-        Dim TRUE_ As Boolean = True
-
         On Error Resume Next
 
         ' If library initialisation fails, Init stays False, but the device count is still probed.
-        If PV_InitProperty() = TRUE_ Then
+        If PV_InitProperty() Then
 
             Init = PV_GpioInitialize(xDev, &HFF00)
 
@@ -57,7 +55,7 @@ Option Explicit On
             ' indices 0 and 1 answer and 2 fails, the count is 2.
             DevStatus = PV_GetVideoSignal(CInt(NumDevices), HasSignal)
 
-            If DevStatus = TRUE_ Then
+            If DevStatus Then
 
                 NumDevices = NumDevices + 1
 
@@ -78,7 +76,6 @@ Option Explicit On
 
     Public Function GetPort(ByVal xDev As Integer) As Integer
 
-        Dim TRUE_ As Boolean = True
         Dim GPIOdata As Long
         Dim DevStatus As Boolean
 
@@ -88,7 +85,7 @@ Option Explicit On
         ' A call that throws leaves DevStatus False, so the read fails with -1.
         DevStatus = PV_GpioGetData(xDev, GPIOdata)
 
-        If DevStatus = TRUE_ Then
+        If DevStatus Then
 
             GetPort = CInt(GPIOdata)
 
